@@ -28,6 +28,7 @@ Module KillClientByPID
                 End
             End If
         End If
+        Dim name As String = p.ProcessName
         ' False means there is no main window or the close request failed, so the process is
         ' forced to stop.
         If Not p.CloseMainWindow() Then
@@ -35,9 +36,9 @@ Module KillClientByPID
         End If
         ' Waits at most one second for the process to end.
         If p.WaitForExit(1000) Then
-            Console.WriteLine("Process {0} has been killed", p.ProcessName)
+            Console.WriteLine("Process {0} has been killed", name)
         Else
-            Console.WriteLine("Unable to kill process {0}", p.ProcessName)
+            Console.WriteLine("Unable to kill process {0}", name)
         End If
     End Sub
 
